@@ -97,9 +97,11 @@ Module IO
 
     Public Function Standardize_path(ByVal aPath As String) As String
 
-        ' Example: "C:\shots" becomes "C:\shots\"; an empty path becomes "\".
-        If Microsoft.VisualBasic.Right(aPath, 1) <> "\" Then
-            aPath = aPath & "\"
+        ' Ends the path with the running system's separator. Example: "/tmp/shots" becomes
+        ' "/tmp/shots/" ("C:\shots" becomes "C:\shots\" on Windows); an empty path becomes the
+        ' separator alone.
+        If Microsoft.VisualBasic.Right(aPath, 1) <> Path.DirectorySeparatorChar Then
+            aPath = aPath & Path.DirectorySeparatorChar
         End If
 
         Standardize_path = aPath

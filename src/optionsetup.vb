@@ -106,4 +106,31 @@ Public Class optionsetup
         get_Config(Startup_path + "config.set")
     End Sub
 
+    ' The lists and the settings go by position: hotVkey_lst {"T", "G", "O"} and Subfix_fn_lst's
+    ' five entries. Empty or unknown text keeps the current setting.
+    Private ReadOnly Vkeys() As Integer = {84, 71, 79}
+    Private ReadOnly Formats() As String = {"jpg", "bmp", "gif", "png", "tif"}
+
+    Public Sub map_Visual_to_vkey(ByRef vkey As Integer, ByVal text As String)
+        Dim i As Integer = hotVkey_lst.Items.IndexOf(text)
+        If i >= 0 Then vkey = Vkeys(i)
+    End Sub
+
+    Public Sub map_vkey_to_Visual(ByVal vkey As Integer, ByRef text As String)
+        Dim i As Integer = Array.IndexOf(Vkeys, vkey)
+        If i >= 0 Then text = hotVkey_lst.Items(i)
+    End Sub
+
+    Public Function map_Visual_to_Format(ByVal text As String) As String
+        Dim i As Integer = Subfix_fn_lst.Items.IndexOf(text)
+        If i < 0 Then Return Subfix_fn
+        Return Formats(i)
+    End Function
+
+    Public Function map_Format_to_Visual(ByVal ext As String) As String
+        Dim i As Integer = Array.IndexOf(Formats, ext)
+        If i < 0 Then Return Subfix_fn_lst.Text
+        Return Subfix_fn_lst.Items(i)
+    End Function
+
 End Class
