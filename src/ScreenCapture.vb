@@ -166,6 +166,7 @@ Public Class ScreenCapture
     Public Sub CaptureWindowToFile(ByVal handle As IntPtr, ByVal filename As String, ByVal format As ImageFormat)
         Dim img As Image = CaptureWindow(handle)
         img.Save(filename, format)
+        img.Dispose()
     End Sub '  ' CaptureWindowToFile
 
     ' /// <summary>
@@ -175,6 +176,7 @@ Public Class ScreenCapture
         ' Passing 0 makes the capture follow GlobalVar.Area.
         Dim img As Image = CaptureScreen(0)
         img.Save(filename, format)
+        img.Dispose()
     End Sub '  ' CaptureScreenToFile
 
 End Class

@@ -69,6 +69,7 @@ Public Class inVisibleCapWin
         Dim tmpPen As Pen
         tmpPen = New Pen(Color.Black, 2)
         e.Graphics.DrawRectangle(tmpPen, drawRect)
+        tmpPen.Dispose()
     End Sub
 
 End Class

@@ -70,12 +70,11 @@ Public Class optionsetup
     End Sub
 
     ''' <summary>
-    ''' Activated fires every time the form regains focus, so unsaved edits are overwritten with the
-    ''' stored values.
+    ''' Each time the dialog opens it shows the stored values; edits stay while it is open.
     ''' </summary>
-    Private Sub optionsetup_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub optionsetup_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
 
-        Show_parameters_on_screen()
+        If Me.Visible Then Show_parameters_on_screen()
 
     End Sub
 

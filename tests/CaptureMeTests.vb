@@ -131,6 +131,8 @@ Public Class CaptureMeTests
         o.Prefix_fn_txt.Text = "P_"
         o.hotVkey_lst.Text = "T"
         o.Subfix_fn_lst.Text = "PNG Image (*.png)"
+        ' Coming back to the dialog from another window keeps what was typed.
+        GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(o, {EventArgs.Empty})
         o.Button1.PerformClick()
         Assert.False(o.Visible)
         Assert.Equal({"set1=" & Shots & Sep, "set2=P_", "set3=png", "set4=84"}, File.ReadAllLines(Config))
