@@ -55,10 +55,15 @@ Public Class CaptureMeTests
         Assert.True(done())
     End Sub
 
+    ' Raises a form's own event, as the window system would.
+    Private Shared Sub Raise(ByVal f As Form, ByVal onEvent As String, ByVal e As EventArgs)
+        f.GetType().GetMethod(onEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {e})
+    End Sub
+
     ' Moves the pointer and raises the overlay's own mouse event there.
     Private Shared Sub Mouse(ByVal f As Form, ByVal onEvent As String, ByVal x As Integer, ByVal y As Integer)
         Cursor.Position = New Point(x, y)
-        GetType(Control).GetMethod(onEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+        Raise(f, onEvent, New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
     End Sub
 
     Private Shared Sub Drag(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
@@ -132,7 +137,7 @@ Public Class CaptureMeTests
         o.hotVkey_lst.Text = "T"
         o.Subfix_fn_lst.Text = "PNG Image (*.png)"
         ' Coming back to the dialog from another window keeps what was typed.
-        GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(o, {EventArgs.Empty})
+        Raise(o, "OnActivated", EventArgs.Empty)
         o.Button1.PerformClick()
         Assert.False(o.Visible)
         Assert.Equal({"set1=" & Shots & Sep, "set2=P_", "set3=png", "set4=84"}, File.ReadAllLines(Config))
