@@ -30,7 +30,6 @@ Public Class inVisibleCapWin
     Private Sub inVisibleCapWin_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         start = True
         Dim onePoint As Point
-        onePoint = New Point
         ' Screen coordinates, not e.X/e.Y, so drawRect can go straight to imgRect; Paint draws it
         ' as client coordinates, which match only while the borderless maximized form starts at
         ' the screen origin.
@@ -43,7 +42,6 @@ Public Class inVisibleCapWin
     Private Sub inVisibleCapWin_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Dim anotherpoint As Point
         If start Then
-            anotherpoint = New Point
             anotherpoint = Cursor.Position
             drawRect = makeRectangle(startX, startY, anotherpoint.X, anotherpoint.Y)
             ' Repaints the whole form so the previous rectangle is erased.
